@@ -120,6 +120,8 @@ Module Harness
             Answer = Nothing
         End Try
         Dim printed As New Dictionary(Of Integer, String)
+        ' Time for the displays to print the last frames they got.
+        Threading.Thread.Sleep(500)
         For Each device In Devices
             device.Value.Kill()
             device.Value.WaitForExit()
