@@ -245,6 +245,11 @@ Friend Class vazeni
 
     Private  Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
+        ' At the hour the running sums are stored as "H" rows and start again from 0.
+        If Now.Hour = nextHourly Then
+            nextHourly = DateAdd(DateInterval.Hour, TickHr, Now).Hour
+            SaveData(True)
+        End If
         If Now > nextMinutes Then
             ' The tick runs on the UI thread and MsgBox pumps messages, so further ticks can
             ' arrive while a cycle is still running; this flag stops them from starting a second
