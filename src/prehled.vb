@@ -22,12 +22,12 @@ Friend Class prehled
                 ListView1.EndUpdate()
                 myData.Close()
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.Critical, "Chyba")
+                MsgBox(ex.Message & vbCr & vbCr & Environment.StackTrace, MsgBoxStyle.Critical, "Chyba")
             End Try
             myConn.Close()
             myConn.Dispose()
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "Chyba")
+            MsgBox(ex.Message & vbCr & vbCr & Environment.StackTrace, MsgBoxStyle.Critical, "Chyba")
         End Try
     End Sub
 End Class
