@@ -10,10 +10,10 @@ Module Harness
     ' Answers a dialog other than a message box; when unset, such a dialog is closed.
     Friend Answer As Action(Of Form)
     Private ReadOnly Devices As New Dictionary(Of Integer, Diagnostics.Process)
+    Private ReadOnly DataFile As String = ConnStr.Substring(ConnStr.IndexOf("Data Source=") + 12)
 
     Private Function Connect() As SqliteConnection
-        Dim soubor As String = ConnStr.Substring(ConnStr.IndexOf("Data Source=") + 12)
-        Dim spojeni As New SqliteConnection("Data Source=" & soubor)
+        Dim spojeni As New SqliteConnection("Data Source=" & DataFile)
         spojeni.Open()
         Return spojeni
     End Function
@@ -21,7 +21,7 @@ Module Harness
     ' A new data file from the program's schema, with the scales (Popis, ComPort, Zobrazovani)
     ' and as many records as asked for, one a minute, the last the newest.
     Sub NewDatabase(ByVal scales As Object()(), Optional ByVal records As Integer = 0)
-        IO.File.Delete(ConnStr.Substring(ConnStr.IndexOf("Data Source=") + 12))
+        IO.File.Delete(DataFile)
         Execute(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")))
         For i As Integer = 0 To scales.Length - 1
             Execute("insert into vahy values (?, ?, ?, ?)", i + 1, scales(i)(0), scales(i)(1), scales(i)(2))
@@ -78,8 +78,8 @@ Module Harness
         Private_(screen, "Timer1_Tick", screen, EventArgs.Empty)
     End Sub
 
-    ' Runs the program's Main; once its window (a plain Form) stands alone, job gets the screen (Nothing when it
-    ' has gone) and the window is closed. Returns what each display printed meanwhile.
+    ' Runs the program's Main; once its window (a plain Form) stands alone, job gets the screen
+    ' (Nothing when it has gone) and the window is closed. Returns what each display printed.
     Function RunProgram(ByVal job As Action(Of vazeni)) As Dictionary(Of Integer, String)
         Dim failure As Exception = Nothing
         Dim answered As New HashSet(Of Form)
@@ -123,7 +123,7 @@ Module Harness
         ' Time for the displays to print the last frames they got.
         Threading.Thread.Sleep(500)
         For Each device In Devices
-            device.Value.Kill()
+            If Not device.Value.HasExited Then device.Value.Kill()
             device.Value.WaitForExit()
             printed(device.Key) = device.Value.StandardOutput.ReadToEnd()
         Next
