@@ -17,7 +17,9 @@ Public Class StartTests
                        due = Now.AddMinutes(5)
                    End Sub)
         Assert.Equal({"|" & New Date(2026, 1, 1, 0, 3, 0).ToString & "|Vaha 3|3", "|" & New Date(2026, 1, 1, 0, 2, 0).ToString & "|Vaha 2|2", "|" & New Date(2026, 1, 1, 0, 1, 0).ToString & "|Vaha 1|1"}, rows)
-        Assert.Equal("Příští kontrola v: " & due.Hour & ":" & due.Minute, status)
+        ' The screen loaded a moment before the job ran.
+        Dim at As Func(Of Date, String) = Function(d) "Příští kontrola v: " & d.Hour & ":" & d.Minute
+        Assert.Contains(status, {at(due), at(due.AddSeconds(-2))})
         Assert.True(timer)
         Assert.Empty(Boxes)
     End Sub
