@@ -85,7 +85,8 @@ Friend Class vazeni
     Private Sub SaveData(Optional ByVal isHod As Boolean = False)
         Dim sqlcommands As New ArrayList
         ' Milliseconds are cut off, and every row in this batch shares the same timestamp.
-        Dim mytime As Date = New Date(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second)
+        Dim nyni As Date = DateTime.Now
+        Dim mytime As Date = New Date(nyni.Year, nyni.Month, nyni.Day, nyni.Hour, nyni.Minute, nyni.Second)
         Dim SavedText As String = ""
         Dim myArray As New ArrayList
         ListBox1.BeginUpdate()
@@ -118,8 +119,8 @@ Friend Class vazeni
         ' bring the readings back.
         vahy = myArray
         'SAVE TO DB
+        Dim myConn As New OleDb.OleDbConnection(ConnStr)
         Try
-            Dim myConn As New OleDb.OleDbConnection(ConnStr)
             myConn.Open()
             For Each sqlvalues As Object() In sqlcommands
                 ' OLE DB binds ? placeholders by position, not by name, so the Parameters.Add
@@ -132,10 +133,11 @@ Friend Class vazeni
                 Dim radkuprivlozeno As Int32
                 radkuprivlozeno = tlacitko.ExecuteNonQuery
             Next
-            myConn.Close()
-            myConn.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message & vbCr & vbCr & Environment.StackTrace, MsgBoxStyle.Critical, "Chyba")
+        Finally
+            myConn.Close()
+            myConn.Dispose()
         End Try
         LoadData()
     End Sub
@@ -314,6 +316,8 @@ Friend Class vazeni
                 SP.Dispose()
             Catch ex As Exception
                 MsgBox("Nelze otevřít com port.", MsgBoxStyle.Critical, "Chyba")
+            Finally
+                SP.Dispose()
             End Try
         End If
     End Sub
@@ -421,6 +425,8 @@ Friend Class vazeni
                 End If
             Catch ex As Exception
                 MsgBox("Nelze otevřít com port.", MsgBoxStyle.Critical, "Chyba")
+            Finally
+                SP.Dispose()
             End Try
         End If
     End Sub
