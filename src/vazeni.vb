@@ -3,7 +3,7 @@ Friend Class vazeni
     Dim ComVaha As Integer = 4
     Dim sproto As Integer = 0
     Dim RunWorker As Boolean = True
-    Dim isRunning As Boolean = False
+    Dim isNacteno As Boolean = False
     Dim isProgres As Boolean = False
     Dim DataRec As String = ""
     Dim nextHourly As Integer
@@ -125,13 +125,13 @@ Friend Class vazeni
             For Each sqlvalues As Object() In sqlcommands
                 ' OLE DB binds ? placeholders by position, not by name, so the Parameters.Add
                 ' calls must stay in the column order dt, tv, vh, vsum.
-                Dim tlacitko As New OleDb.OleDbCommand("insert into vazeni (dt, tv, vh, vsum) values (?, ?, ?, ?)", myConn)
-                tlacitko.Parameters.Add("@dt", OleDb.OleDbType.Date).Value = sqlvalues(0)
-                tlacitko.Parameters.Add("@tv", OleDb.OleDbType.VarWChar).Value = CStr(sqlvalues(1))
-                tlacitko.Parameters.Add("@vh", OleDb.OleDbType.VarWChar).Value = CStr(sqlvalues(2))
-                tlacitko.Parameters.Add("@vsum", OleDb.OleDbType.Double).Value = CDbl(sqlvalues(3))
+                Dim prikaz As New OleDb.OleDbCommand("insert into vazeni (dt, tv, vh, vsum) values (?, ?, ?, ?)", myConn)
+                prikaz.Parameters.Add("@dt", OleDb.OleDbType.Date).Value = sqlvalues(0)
+                prikaz.Parameters.Add("@tv", OleDb.OleDbType.VarWChar).Value = CStr(sqlvalues(1))
+                prikaz.Parameters.Add("@vh", OleDb.OleDbType.VarWChar).Value = CStr(sqlvalues(2))
+                prikaz.Parameters.Add("@vsum", OleDb.OleDbType.Double).Value = CDbl(sqlvalues(3))
                 Dim radkuprivlozeno As Int32
-                radkuprivlozeno = tlacitko.ExecuteNonQuery
+                radkuprivlozeno = prikaz.ExecuteNonQuery
             Next
         Catch ex As Exception
             MsgBox(ex.Message & vbCr & vbCr & Environment.StackTrace, MsgBoxStyle.Critical, "Chyba")
@@ -205,11 +205,11 @@ Friend Class vazeni
             exportdata = exportdata & vbCrLf & "Tištěno dne: " & Now.ToString & vbCrLf & vbCrLf
             ' The RichTextBox is used only to produce the RTF file; the monospaced font keeps the
             ' padded columns aligned.
-            Dim aaa As New RichTextBox
-            aaa.AppendText(exportdata)
-            aaa.Font = New Font("Lucida Console", 9)
-            aaa.SaveFile(mydialog.FileName)
-            aaa.Dispose()
+            Dim rtfDokument As New RichTextBox
+            rtfDokument.AppendText(exportdata)
+            rtfDokument.Font = New Font("Lucida Console", 9)
+            rtfDokument.SaveFile(mydialog.FileName)
+            rtfDokument.Dispose()
         End If
     End Sub
 
@@ -341,9 +341,9 @@ Friend Class vazeni
                 SP.DiscardInBuffer()
                 SP.DiscardOutBuffer()
                 Threading.Thread.Sleep(300)
-                Dim zbytek As Integer = 0
-                isRunning = False
-                Do While Not isRunning
+                Dim pokusy As Integer = 0
+                isNacteno = False
+                Do While Not isNacteno
                     ' Chr(Hex(5)) evaluates to Chr(5), the ENQ control character; the scale is
                     ' expected to answer with ACK (6), after which DC1 (17) requests the reading.
                     SP.Write(Chr(Hex(5)))
@@ -366,7 +366,7 @@ Friend Class vazeni
                                     retezec = retezec.Substring(0, retezec.Length - 3)
                                     retezec = retezec.Substring(1)
                                     retezec = retezec.Substring(0, retezec.Length - 2).Replace(" ", "")
-                                    isRunning = True
+                                    isNacteno = True
                                     Exit Do
                                 Catch ex As Exception
                                     retezec = ""
@@ -376,8 +376,8 @@ Friend Class vazeni
                     End If
                     ' At most 11 polls of at least 200 ms each are made before giving up with an
                     ' empty result.
-                    zbytek = zbytek + 1
-                    If zbytek > 10 Then
+                    pokusy = pokusy + 1
+                    If pokusy > 10 Then
                         retezec = ""
                         Exit Do
                     End If
