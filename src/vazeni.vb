@@ -263,7 +263,7 @@ Friend Class vazeni
                 ' assigns a new list to vahy, so every configured scale is read exactly once per
                 ' cycle.
                 For Each myvaha As ArrayList In vahy
-                    status.Text = status.Text & vbCrLf & Now.ToString & " | Kontrola " & myvaha(1)
+                    status.Text = status.Text & vbCrLf & Now.ToString & " | Kontrola " & myvaha(vahyVeta.Popis)
                     VemVahu(myvaha)
                 Next
                 SaveData()
@@ -410,7 +410,7 @@ Friend Class vazeni
                         ' Rows are matched by ID, not by reference, because each earlier call in
                         ' the same cycle replaced vahy with freshly built rows, so myvaha is no
                         ' longer an element of the current list.
-                        If rec(0) = myvaha(0) Then
+                        If rec(vahyVeta.ID) = myvaha(vahyVeta.ID) Then
                             myitem.Add(hodnota)
                             ' minVaha holds only the latest reading, while hodVaha adds every
                             ' reading up, e.g. 2.5 then 3 gives hodVaha 5.5.
