@@ -87,13 +87,11 @@ Friend Class vazeni
         ' Milliseconds are cut off, and every row in this batch shares the same timestamp.
         Dim nyni As Date = DateTime.Now
         Dim mytime As Date = New Date(nyni.Year, nyni.Month, nyni.Day, nyni.Hour, nyni.Minute, nyni.Second)
-        Dim SavedText As String = ""
         Dim myArray As New ArrayList
         ListBox1.BeginUpdate()
         ListBox1.Items.Clear()
         For Each myvaha As ArrayList In vahy
             Dim myItem As New ArrayList
-            myItem = New ArrayList
             myItem.Add(myvaha(vahyVeta.ID))
             myItem.Add(myvaha(vahyVeta.Popis))
             myItem.Add(myvaha(vahyVeta.ComPort))
@@ -127,11 +125,10 @@ Friend Class vazeni
                 ' calls must stay in the column order dt, tv, vh, vsum.
                 Dim prikaz As New OleDb.OleDbCommand("insert into vazeni (dt, tv, vh, vsum) values (?, ?, ?, ?)", myConn)
                 prikaz.Parameters.Add("@dt", OleDb.OleDbType.Date).Value = sqlvalues(0)
-                prikaz.Parameters.Add("@tv", OleDb.OleDbType.VarWChar).Value = CStr(sqlvalues(1))
-                prikaz.Parameters.Add("@vh", OleDb.OleDbType.VarWChar).Value = CStr(sqlvalues(2))
+                prikaz.Parameters.Add("@tv", OleDb.OleDbType.VarWChar).Value = sqlvalues(1)
+                prikaz.Parameters.Add("@vh", OleDb.OleDbType.VarWChar).Value = sqlvalues(2)
                 prikaz.Parameters.Add("@vsum", OleDb.OleDbType.Double).Value = CDbl(sqlvalues(3))
-                Dim radkuprivlozeno As Int32
-                radkuprivlozeno = prikaz.ExecuteNonQuery
+                prikaz.ExecuteNonQuery()
             Next
         Catch ex As Exception
             MsgBox(ex.Message & vbCr & vbCr & Environment.StackTrace, MsgBoxStyle.Critical, "Chyba")
@@ -195,7 +192,6 @@ Friend Class vazeni
             exportdata = exportdata & "Váha".PadRight(20) & " | "
             exportdata = exportdata & "Hmotnost".PadRight(8) & " | " & vbCrLf
             exportdata = exportdata & "".PadLeft(62, "-"c) & vbCrLf
-            Dim sum As Double = 0
             For n As Integer = 0 To ListView1.Items.Count - 1
                 exportdata = exportdata & ListView1.Items(n).SubItems(1).Text.PadRight(3) & " | "
                 exportdata = exportdata & ListView1.Items(n).SubItems(2).Text.PadRight(20) & " | "
@@ -226,7 +222,6 @@ Friend Class vazeni
             exportdata = exportdata & "Datum a čas".PadRight(20) & ";"
             exportdata = exportdata & "Váha".PadRight(20) & ";"
             exportdata = exportdata & "Hmotnost".PadRight(8) & ";" & vbCrLf
-            Dim sum As Double = 0
             For n As Integer = 0 To ListView1.Items.Count - 1
                 exportdata = exportdata & ListView1.Items(n).SubItems(1).Text & ";"
                 exportdata = exportdata & ListView1.Items(n).SubItems(2).Text & ";"
@@ -324,8 +319,7 @@ Friend Class vazeni
     Private  Sub VemVahu(ByVal myvaha As ArrayList)
 
 
-        Dim port As Integer = 0
-        port = myvaha(vahyVeta.ComPort)
+        Dim port As Integer = myvaha(vahyVeta.ComPort)
         ' Port 0 means no scale is configured; its values stay as they are.
         If port > 0 Then
             Dim SP As New SerialPort("COM" & port)
@@ -344,9 +338,9 @@ Friend Class vazeni
                 Dim pokusy As Integer = 0
                 isNacteno = False
                 Do While Not isNacteno
-                    ' Chr(Hex(5)) evaluates to Chr(5), the ENQ control character; the scale is
+                    ' Chr(5) is the ENQ control character; the scale is
                     ' expected to answer with ACK (6), after which DC1 (17) requests the reading.
-                    SP.Write(Chr(Hex(5)))
+                    SP.Write(Chr(5))
                     Threading.Thread.Sleep(200)
                     retezec = SP.ReadExisting
                     If Not retezec = "" Then
