@@ -308,7 +308,6 @@ Friend Class vazeni
                     SP.Write(myretezec & vbCrLf)
                 Next
                 SP.Close()
-                SP.Dispose()
             Catch ex As Exception
                 MsgBox("Nelze otevřít com port.", MsgBoxStyle.Critical, "Chyba")
             Finally
@@ -380,7 +379,6 @@ Friend Class vazeni
                 SP.DiscardInBuffer()
                 SP.DiscardOutBuffer()
                 SP.Close()
-                SP.Dispose()
                 If retezec = "" Then
                     MsgBox("Nebyla přijata žádná data.", MsgBoxStyle.Critical, "Chyba")
                 Else
